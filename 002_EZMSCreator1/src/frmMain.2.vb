@@ -380,6 +380,13 @@ Partial Public Class frmMain
 
     End Sub
 
+    'Both exports need a recipient, and the user and password when authorization is ticked
+    Public Sub ValidateFields()
+        Dim bValid As Boolean = lstTO.Items.Count + lstCC.Items.Count + lstBCC.Items.Count > 0 And (Not cbSMTPAuth.Checked Or (txtUser.Text <> "" And txtPass.Text <> ""))
+        Button8.Enabled = bValid
+        Button9.Enabled = bValid
+    End Sub
+
 #End Region
 
 End Class
