@@ -1157,7 +1157,7 @@ SaveRegistration:
                     sPriority = "Normal"
             End Select
 
-            sOut = sOut & "  Priority:    " & IIf(bRegistered, Utils.SuperTrim(sPriority), "Feature Disabled, Please Register!") & vbNewLine : If Not bRegistered Then sPriority = "Normal"
+            sOut = sOut & "  Priority:    " & IIf(bRegistered, Utils.SuperTrim(sPriority), "Feature Disabled, Please Register!") & vbNewLine : If Not bRegistered Then sPriority = "Normal" : saArguments(10) = Nothing
         End If
 
         If Not saArguments(17) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(17))) > 0 Then
@@ -1558,7 +1558,7 @@ SaveRegistration:
                 objMsg.BodyEncoding = System.Text.Encoding.GetEncoding("iso-8859-1")
                 ' Emptied after both views are added so the body text is not sent a third time
                 ' outside the views.
-                objMsg.Body = ""
+                objMsg.Body = Nothing
             Else
                 ' Without alternate views, the signature goes straight into the body, in <pre>
                 ' when the body is HTML.

@@ -13,17 +13,22 @@ Friend Module Helpers
         Return sDir
     End Function
 
+    ''' <summary>A text that no other message holds, to find a test's own message by.</summary>
+    Public Function Mark() As String
+        Return "m" & Guid.NewGuid().ToString("N")
+    End Function
+
     ''' <summary>
-    ''' Runs "mono EZMailSend.exe args" in sDir with its own settings store (sRegistry), feeding
-    ''' sInput to its standard input, and gives back what it printed.
+    ''' Runs "mono EZMailSend.exe args" in sDir with its own settings (Mono keeps them under sHome),
+    ''' feeding sInput to its standard input, and gives back what it printed.
     ''' </summary>
-    Public Function RunMail(ByVal sDir As String, ByVal sRegistry As String, ByVal sInput As String, ByVal ParamArray args() As String) As String
+    Public Function RunMail(ByVal sDir As String, ByVal sHome As String, ByVal sInput As String, ByVal ParamArray args() As String) As String
         Dim psi As New ProcessStartInfo("mono", "'" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EZMailSend.exe") & "' " & String.Join(" ", args.Select(Function(a) "'" & a.Replace("'", "'\''") & "'")))
         psi.UseShellExecute = False
         psi.WorkingDirectory = sDir
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
-        psi.EnvironmentVariables("MONO_REGISTRY_PATH") = sRegistry
+        psi.EnvironmentVariables("HOME") = sHome
         Using p As Process = Process.Start(psi)
             p.StandardInput.Write(sInput)
             p.StandardInput.Close()
@@ -31,6 +36,16 @@ Friend Module Helpers
             Assert.True(p.WaitForExit(60000), "EZMailSend did not end")
             Return sOut
         End Using
+    End Function
+
+    ''' <summary>RunMail with new settings, from al@example.com through aiosmtpd.</summary>
+    Public Function Send(ByVal sDir As String, ByVal sInput As String, ByVal ParamArray args() As String) As String
+        Return RunMail(sDir, NewDir(), sInput, args.Concat({"/from:al@example.com", "/smtp:127.0.0.1", "/port:" & SmtpPort}).ToArray())
+    End Function
+
+    ''' <summary>The text of the settings that EZMailSend saved under sHome.</summary>
+    Public Function Settings(ByVal sHome As String) As String
+        Return File.ReadAllText(Assert.Single(Directory.GetFiles(sHome, "values.xml", SearchOption.AllDirectories)))
     End Function
 
     ''' <summary>The stored messages that contain sMarker.</summary>
