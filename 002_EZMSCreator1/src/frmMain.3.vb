@@ -23,8 +23,8 @@ Partial Public Class frmMain
             End If
         End If
         Dim sName, sSerial
-        sName = GetSetting("Altalix QuadeLor\EZMailSend", "Settings", "Name", "UNREGISTERED")
-        sSerial = GetSetting("Altalix QuadeLor\EZMailSend", "Settings", "Serial", "0000-0000-0000-0000-00")
+        sName = GetSetting("Example Vendor\EZMailSend", "Settings", "Name", "UNREGISTERED")
+        sSerial = GetSetting("Example Vendor\EZMailSend", "Settings", "Serial", "0000-0000-0000-0000-00")
         ' bRegistered holds the text "True" or "False". Later CBool calls and comparisons with
         ' False convert it back. Registration needs a valid serial format and a stored name longer
         ' than 2 characters.
@@ -66,6 +66,7 @@ Partial Public Class frmMain
         ' user never touches the list.
         cmbPriority.SelectedIndex = 1
         cmbSSL.SelectedIndex = 0
+        sPort = CStr(numPort.Value)
         ' The second tab starts disabled.
         TabControl1.TabPages(1).Enabled = False
         ValidateFields()
@@ -84,8 +85,22 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        End
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+        ImportFile(Open4, "Import EZMS File", "EZMailSend Config Files (*.ezms)|*.ezms")
+    End Sub
+
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
+        ImportFile(Open5, "Import Batch File", "Batch Files (*.bat)|*.bat")
+    End Sub
+
+    ''' <summary>
+    ''' Fills the form from the file picked in dlg, as Form1_Load does for a file on the command line.
+    ''' </summary>
+    Private Sub ImportFile(ByVal dlg As OpenFileDialog, ByVal sTitle As String, ByVal sFilter As String)
+        dlg.Title = sTitle
+        dlg.Filter = sFilter
+        If dlg.ShowDialog(Me) = DialogResult.Cancel Then Exit Sub
+        LoadConfig(File.ReadAllText(dlg.FileName))
     End Sub
 
     ''' <summary>
@@ -238,7 +253,7 @@ Partial Public Class frmMain
         ValidateFields()
     End Sub
 
-    Private Sub txtMessage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtMessage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMessage.TextChanged
         sMessage = txtMessage.Text
     End Sub
 
@@ -279,6 +294,91 @@ Partial Public Class frmMain
             sEnv = "true"
         Else
             sEnv = ""
+        End If
+    End Sub
+
+    Private Sub txtCC_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCC.TextChanged
+        ValidateFields()
+    End Sub
+
+    Private Sub txtAltMessage_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAltMessage.TextChanged
+        sAltMessage = txtAltMessage.Text
+    End Sub
+
+    Private Sub numPort_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles numPort.ValueChanged
+        ' Port 25 is the default, which the exports leave out.
+        sPort = CStr(numPort.Value)
+    End Sub
+
+    Private Sub cmbSSL_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSSL.SelectedIndexChanged
+        ' "(none)", "yes" or "no", as the exports compare it.
+        sSSL = LCase(cmbSSL.Text)
+    End Sub
+
+    Private Sub cbLogFile_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbLogFile.TextChanged
+        sLogFile = cbLogFile.Text
+    End Sub
+
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
+        ' EZMailSend writes only .log and .txt log files.
+        cbLogFile.Text = PickFile(Open3, "Log File", "Log Files (*.log;*.txt)|*.log;*.txt", cbLogFile.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Open1 to Open3 only pick a file, so choosing an existing one asks nothing. Cancel keeps
+    ''' sCurrent.
+    ''' </summary>
+    Private Function PickFile(ByVal dlg As SaveFileDialog, ByVal sTitle As String, ByVal sFilter As String, ByVal sCurrent As String) As String
+        dlg.Title = sTitle
+        dlg.Filter = sFilter
+        dlg.OverwritePrompt = False
+        If dlg.ShowDialog(Me) = DialogResult.Cancel Then Return sCurrent
+        Return dlg.FileName
+    End Function
+
+    Private Sub cbIMG_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbIMG.CheckedChanged
+        ' Include Remote is usable only while inline images are ticked under HTML.
+        If cbIMG.Checked Then
+            sIMG = "true"
+            cbRemote.Enabled = cbHTML.Checked
+        Else
+            sIMG = ""
+            cbRemote.Enabled = False
+        End If
+    End Sub
+
+    Private Sub cbRemote_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbRemote.CheckedChanged
+        sRemote = IIf(cbRemote.Checked, "true", "")
+    End Sub
+
+    Private Sub cbNoHeader_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbNoHeader.CheckedChanged
+        sNoHeader = IIf(cbNoHeader.Checked, "true", "")
+    End Sub
+
+    Private Sub cbPrepend_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbPrepend.CheckedChanged
+        sPrepend = IIf(cbPrepend.Checked, "true", "")
+    End Sub
+
+    ''' <summary>
+    ''' The grey text is a placeholder, never a header. Both events are handled, since LoadConfig
+    ''' sets the text and the colour in either order.
+    ''' </summary>
+    Private Sub txtHeaders_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHeaders.TextChanged, txtHeaders.ForeColorChanged
+        sHeaders = IIf(txtHeaders.ForeColor = SystemColors.GrayText, "", txtHeaders.Text)
+        cbPrepend.Enabled = sHeaders <> ""
+    End Sub
+
+    Private Sub txtHeaders_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHeaders.Enter
+        If txtHeaders.ForeColor = SystemColors.GrayText Then
+            txtHeaders.Text = ""
+            txtHeaders.ForeColor = SystemColors.ControlText
+        End If
+    End Sub
+
+    Private Sub txtHeaders_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHeaders.Leave
+        If txtHeaders.Text = "" Then
+            txtHeaders.ForeColor = SystemColors.GrayText
+            txtHeaders.Text = "header1=value;header2=value2"
         End If
     End Sub
 End Class

@@ -44,7 +44,7 @@ Partial Public Class frmMain
             sText = sText & IIf(sLogAppend <> "" And sLogFile <> "", IIf(sText <> "", vbCrLf, "") & "/LOGAPPEND", "")
             sText = sText & IIf(sEnv <> "", IIf(sText <> "", vbCrLf, "") & "/ENV", "")
             sText = sText & IIf(sQuiet <> "", IIf(sText <> "", vbCrLf, "") & "/QUIET", "")
-            sText = sText & IIf(sAttach <> "" And sHTML <> "" And sPlain <> "", IIf(sText <> "", vbCrLf, "") & "/ATTACH:" & sAttach, "")
+            sText = sText & IIf(sAttach <> "", IIf(sText <> "", vbCrLf, "") & "/ATTACH:" & sAttach, "")
             sText = sText & IIf(sEmbed <> "", IIf(sText <> "", vbCrLf, "") & "/EMBED:" & sEmbed, "")
             sText = sText & IIf(sNoHeader <> "", IIf(sText <> "", vbCrLf, "") & "/NOHEADER", "")
             Dim objWrite As System.IO.TextWriter

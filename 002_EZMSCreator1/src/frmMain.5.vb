@@ -150,7 +150,7 @@ Partial Public Class frmMain
                 '/QUIET
                 s = s & IIf(sQuiet <> "", IIf(s = "", "", " ") & "/QUIET", "")
                 '/ATTACH
-                s = s & IIf(sAttach <> "" And sHTML <> "" And sPlain <> "", IIf(s = "", "", " ") & "/ATTACH:" & sAttach & "", "")
+                s = s & IIf(sAttach <> "", IIf(s = "", "", " ") & "/ATTACH:" & sAttach & "", "")
                 '/EMBED
                 s = s & IIf(sEmbed <> "", IIf(s = "", "", " ") & "/EMBED:" & sEmbed & "", "")
                 '/NOHEADER
@@ -200,6 +200,34 @@ Partial Public Class frmMain
 
         'Validate
         Call ValidateFields()
+    End Sub
+
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
+        If txtAttach.Text <> "" Then lstAttach.Items.Add(txtAttach.Text) : txtAttach.Text = ""
+        sAttach = Join(lstAttach.Items.Cast(Of String).ToArray(), ";")
+        ValidateFields()
+    End Sub
+
+    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
+        txtAttach.Text = PickFile(Open1, "Attach File", "All Files (*.*)|*.*", txtAttach.Text)
+    End Sub
+
+    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
+        txtEmbed.Text = PickFile(Open2, "Embed File", "All Files (*.*)|*.*", txtEmbed.Text)
+    End Sub
+
+    ''' <summary>
+    ''' A file added as the plain-text alternative is listed as "ALTEMBED: file". The list is then
+    ''' relabelled and sEmbed and sAltEmbed rebuilt by cbPlain_CheckedChanged.
+    ''' </summary>
+    Private Sub Button16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
+        If txtEmbed.Text <> "" Then lstEmbed.Items.Add(IIf(cbAltEmbed.Checked, "ALTEMBED: ", "") & txtEmbed.Text) : txtEmbed.Text = ""
+        cbPlain_CheckedChanged(sender, e)
+    End Sub
+
+    Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
+        If lstEmbed.SelectedIndex >= 0 Then lstEmbed.Items.RemoveAt(lstEmbed.SelectedIndex)
+        cbPlain_CheckedChanged(sender, e)
     End Sub
 
 #End Region

@@ -58,18 +58,22 @@ Friend Module Helpers
         Return Assert.Single(Delivered(sMarker))
     End Function
 
+    ''' <summary>The path typed into the next file dialog.</summary>
+    Public FileToPick As String
+
     ''' <summary>
     ''' Starts a timer that answers each modal dialog while it runs: a message box is closed, and
-    ''' a file dialog gets sFile typed into its "File name:" box and its Save or Open button pressed.
+    ''' a file dialog gets FileToPick typed into its "File name:" box and its Save or Open button
+    ''' pressed. It runs in the message loop of a dialog on this thread.
     ''' </summary>
-    Public Function Answer(Optional ByVal sFile As String = Nothing) As Timer
+    Public Function Answer() As Timer
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                    If f.GetType().Name = "MessageBoxForm" Then f.Close()
                                    If f.GetType().Name = "DialogForm" Then
                                        Dim controls As IEnumerable(Of Control) = AllControls(f)
-                                       controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+                                       controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileToPick
                                        controls.OfType(Of Button).First(Function(b) b.Text = "Save" Or b.Text = "Open").PerformClick()
                                    End If
                                Next
@@ -82,13 +86,18 @@ Friend Module Helpers
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
-    ''' <summary>frmMain, shown as EZMSCreator starts it, with its unregistered notice answered.</summary>
+    ''' <summary>frmMain, shown as EZMSCreator starts it (its notice needs Answer running).</summary>
     Public Function ShowForm() As frmMain
-        Dim t As Timer = Answer()
         Dim f As New frmMain
         f.Show()
-        t.Stop()
         Return f
+    End Function
+
+    ''' <summary>Clicks an export button, picking a new file, and gives back what it wrote.</summary>
+    Public Function Export(ByVal b As Button, ByVal sExt As String) As String
+        FileToPick = Path.Combine(NewDir(), "out" & sExt)
+        b.PerformClick()
+        Return File.ReadAllText(FileToPick)
     End Function
 
 End Module
