@@ -66,6 +66,7 @@ Partial Public Class frmMain
         ' user never touches the list.
         cmbPriority.SelectedIndex = 1
         cmbSSL.SelectedIndex = 0
+        ' The designer's port can be set before numPort_ValueChanged is joined, so it is read here.
         sPort = CStr(numPort.Value)
         ' The second tab starts disabled.
         TabControl1.TabPages(1).Enabled = False
