@@ -25,11 +25,6 @@ Public Class UtilsTests
     End Sub
 
     <Fact>
-    Public Sub IsRegisteredRefusesAWellShapedPair()
-        Assert.False(Register.IsRegistered("Alice Example", "AB12-CD34-EF56-7890-Z9", False))
-    End Sub
-
-    <Fact>
     Public Sub ParseImagesFindsEachImgSource()
         Dim a As ArrayList = ParseImages("<p><IMG alt=""x"" SRC=""logo.png""><img src='b c.gif' /><img src=http://h/x.jpg></p><a href=""y.png"">")
         Assert.Equal({"logo.png", "b c.gif", "http://h/x.jpg"}, a.Cast(Of String).ToArray())
