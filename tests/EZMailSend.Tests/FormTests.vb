@@ -10,6 +10,14 @@ Public Class FormTests
         Return sText.Split({vbCrLf}, StringSplitOptions.None).Last()
     End Function
 
+    ''' <summary>Picks a new file named sName through a browse button and gives back its path.</summary>
+    Private Function Browse(ByVal b As Button, ByVal sName As String) As String
+        FileToPick = Path.Combine(NewDir(), sName)
+        File.WriteAllText(FileToPick, "x")
+        b.PerformClick()
+        Return FileToPick
+    End Function
+
     Private Sub AddTo(ByVal f As frmMain, ByVal sAddress As String)
         f.txtTo.Text = sAddress
         f.Button1.PerformClick()
@@ -120,16 +128,13 @@ Public Class FormTests
         Using Answer()
             Dim f As frmMain = ShowForm()
             AddTo(f, "a@example.com")
-            FileToPick = Path.Combine(NewDir(), "report.txt")
-            File.WriteAllText(FileToPick, "r")
-            f.Button13.PerformClick()
-            Assert.Equal(FileToPick, f.txtAttach.Text)
+            Dim sFile As String = Browse(f.Button13, "report.txt")
+            Assert.Equal(sFile, f.txtAttach.Text)
             f.Button12.PerformClick()
             f.txtAttach.Text = "b.txt"
             f.Button12.PerformClick()
             f.lstAttach.SelectedIndex = 1
             f.Button11.PerformClick()
-            Dim sFile As String = FileToPick
             Assert.Equal({"/TO:a@example.com", "/ATTACH:" & sFile}, Switches(Export(f.Button8, ".ezms")))
         End Using
     End Sub
@@ -139,10 +144,7 @@ Public Class FormTests
         Using Answer()
             Dim f As frmMain = ShowForm()
             AddTo(f, "a@example.com")
-            FileToPick = Path.Combine(NewDir(), "page.html")
-            File.WriteAllText(FileToPick, "<p>")
-            f.Button14.PerformClick()
-            Dim sPage As String = FileToPick
+            Dim sPage As String = Browse(f.Button14, "page.html")
             Assert.Equal(sPage, f.txtEmbed.Text)
             f.Button16.PerformClick()
             f.cbHTML.Checked = True
@@ -169,9 +171,7 @@ Public Class FormTests
         Using Answer()
             Dim f As frmMain = ShowForm()
             FillAll(f)
-            FileToPick = Path.Combine(NewDir(), "mail.log")
-            f.Button6.PerformClick()
-            Dim sLog As String = FileToPick
+            Dim sLog As String = Browse(f.Button6, "mail.log")
             Assert.Equal({"/TO:a@example.com", "/FROM:al@example.com", "/SUBJECT:Weekly report a\/b", "/MESSAGE:one", "two", "/HTML", "/IMG", "/REMOTE", "/PLAIN",
                           "/ALTMESSAGE:plain words", "/ALTEMBED:alt.txt", "/CC:c@example.com", "/BCC:d@example.com", "/SMTP:smtp.example.com", "/USER:al", "/PASS:pw",
                           "/PORT:587", "/SSL", "/PRIORITY:high", "/XHEADERS:A=1", "/LOGFILE:" & sLog, "/LOGAPPEND", "/ENV", "/QUIET", "/ATTACH:a.txt", "/EMBED:e.html", "/NOHEADER"},
