@@ -845,10 +845,8 @@ SaveRegistration:
                         End If
                     End If
 
-                    ' Path.GetDirectoryName of a bare file name returns "", and
-                    ' Directory.Exists("") is false. So "/logfile:run.log" writes to
-                    ' EZMailSend.log in the executable's folder, not to run.log in the current
-                    ' directory.
+                    ' A name without a folder resolves against the current directory.
+                    sLogFile = System.IO.Path.GetFullPath(sLogFile)
                     If Not Directory.Exists(System.IO.Path.GetDirectoryName(sLogFile)) Then
                         sLogFile = System.AppDomain.CurrentDomain.BaseDirectory + "EZMailSend.log"
                     End If

@@ -91,8 +91,9 @@ Partial Public Class frmMain
 
             ' The switches are appended right after sEZSMFile, so they share its last line.
             ' Because s already holds the header, each switch gets a leading space. Every "/" in
-            ' subject, headers and message text is written as "\/". Message line breaks become
-            ' "\n" because a real newline would end the batch command. /PORT is written whenever
+            ' subject, headers, message text and file names is written as "\/". Message line
+            ' breaks, CR LF or a bare LF, become "\n" because a real newline would end the batch
+            ' command. /PORT is written whenever
             ' Val(sPort) is not 25: "587" gives "/PORT:587", while "25" is left out. For SSL,
             ' "yes" gives /SSL, any other value except "" or "(none)" gives /NOSSL. If sPrepend is
             ' "true", the header switch becomes /XHEADERS.
@@ -107,7 +108,7 @@ Partial Public Class frmMain
                 '/SUBJECT
                 s = s & IIf(sSubject = "", "", IIf(s = "", "", " ") & "/SUBJECT:" & Replace(sSubject, "/", "\/") & "")
                 '/MESSAGE
-                s = s & IIf(sMessage = "", "", IIf(s = "", "", " ") & "/MESSAGE:" & Replace(Replace(sMessage, "/", "\/"), vbCrLf, "\n") & "")
+                s = s & IIf(sMessage = "", "", IIf(s = "", "", " ") & "/MESSAGE:" & Replace(Replace(Replace(sMessage, "/", "\/"), vbCrLf, "\n"), vbLf, "\n") & "")
                 '/HTML
                 s = s & IIf(sHTML = "", "", IIf(s = "", "", " ") & "/HTML")
                 '/IMG
@@ -117,9 +118,9 @@ Partial Public Class frmMain
                 '/PLAIN
                 s = s & IIf(sHTML <> "" And sPlain <> "", IIf(s = "", "", " ") & "/PLAIN", "")
                 '/ALTMESSAGE
-                s = s & IIf(sAltMessage <> "" And sHTML <> "" And sPlain <> "", IIf(s = "", "", " ") & "/ALTMESSAGE:" & Replace(Replace(sAltMessage, "/", "\/"), vbCrLf, "\n") & "", "")
+                s = s & IIf(sAltMessage <> "" And sHTML <> "" And sPlain <> "", IIf(s = "", "", " ") & "/ALTMESSAGE:" & Replace(Replace(Replace(sAltMessage, "/", "\/"), vbCrLf, "\n"), vbLf, "\n") & "", "")
                 '/ALTEMBED
-                s = s & IIf(sAltEmbed <> "" And sHTML <> "" And sPlain <> "", IIf(s = "", "", " ") & "/ALTEMBED:" & sAltEmbed & "", "")
+                s = s & IIf(sAltEmbed <> "" And sHTML <> "" And sPlain <> "", IIf(s = "", "", " ") & "/ALTEMBED:" & Replace(sAltEmbed, "/", "\/") & "", "")
                 '/CC
                 s = s & IIf(sCC = "", "", IIf(s = "", "", " ") & "/CC:" & sCC & "")
                 '/BCC
@@ -139,7 +140,7 @@ Partial Public Class frmMain
                 '/HEADERS
                 s = s & IIf(sHeaders <> "", IIf(s = "", "", " ") & IIf(sPrepend <> "true", "/", "/X") & "HEADERS:" & Replace(sHeaders, "/", "\/") & "", "")
                 '/LOGFILE
-                s = s & IIf(sLogFile <> "" And LCase(sLogFile) <> LCase("EZMailSend.log"), IIf(s = "", "", " ") & "/LOGFILE:" & sLogFile & "", "")
+                s = s & IIf(sLogFile <> "" And LCase(sLogFile) <> LCase("EZMailSend.log"), IIf(s = "", "", " ") & "/LOGFILE:" & Replace(sLogFile, "/", "\/") & "", "")
                 ' If the log name is EZMailSend.log in any letter case, only a bare /LOGFILE is
                 ' written and the name is left out.
                 s = s & IIf(LCase(sLogFile) = LCase("EZMailSend.log"), IIf(s = "", "", " ") & "/LOGFILE" & "", "")
@@ -150,9 +151,9 @@ Partial Public Class frmMain
                 '/QUIET
                 s = s & IIf(sQuiet <> "", IIf(s = "", "", " ") & "/QUIET", "")
                 '/ATTACH
-                s = s & IIf(sAttach <> "", IIf(s = "", "", " ") & "/ATTACH:" & sAttach & "", "")
+                s = s & IIf(sAttach <> "", IIf(s = "", "", " ") & "/ATTACH:" & Replace(sAttach, "/", "\/") & "", "")
                 '/EMBED
-                s = s & IIf(sEmbed <> "", IIf(s = "", "", " ") & "/EMBED:" & sEmbed & "", "")
+                s = s & IIf(sEmbed <> "", IIf(s = "", "", " ") & "/EMBED:" & Replace(sEmbed, "/", "\/") & "", "")
                 '/NOHEADER
                 s = s & IIf(sNoHeader <> "", IIf(s = "", "", " ") & "/NOHEADER", "")
 

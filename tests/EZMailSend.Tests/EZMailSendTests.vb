@@ -91,11 +91,11 @@ Public Class EZMailSendTests
 
     <Fact>
     Public Sub E8LogsEachRunAndAppends()
-        Dim sLog As String = Path.Combine(NewDir(), "run.log"), m1 As String = Mark(), m2 As String = Mark()
+        Dim sDir As String = NewDir(), m1 As String = Mark(), m2 As String = Mark()
         For Each m As String In {m1, m2}
-            Send(NewDir(), "", "/to:bob@example.com", "/subject:" & m, "/message:x", "/logfile:" & sLog.Replace("/", "\/"), "/logappend")
+            Send(sDir, "", "/to:bob@example.com", "/subject:" & m, "/message:x", "/logfile:run.log", "/logappend")
         Next
-        Assert.Matches("Subject:     " & m1 & "[\s\S]*Success: The E-Mail has been sent[\s\S]*Subject:     " & m2 & "[\s\S]*Success", File.ReadAllText(sLog))
+        Assert.Matches("Subject:     " & m1 & "[\s\S]*Success: The E-Mail has been sent[\s\S]*Subject:     " & m2 & "[\s\S]*Success", File.ReadAllText(Path.Combine(sDir, "run.log")))
     End Sub
 
     <Fact>
