@@ -163,7 +163,7 @@ Module EZMailSend
         Do
             ' Every listed switch ends up as the split marker followed by its lowercased name. The
             ' catch-all at 195 would give the same result, so the list matters in two places: the
-            ' renames (/body: becomes message:, /altbody becomes altmessage:) and the fact that it
+            ' renames (/body: becomes message:, /altbody: becomes altmessage:) and the fact that it
             ' runs before the escape step at 194. The comparison is case-insensitive, so "/TO:"
             ' and "/to:" both match.
             sCLArgument = Replace(sCLArgument, "/to:", "ÿÿÿÿ____switch____ÿÿÿÿto:", 1, , CompareMethod.Text)
@@ -172,7 +172,7 @@ Module EZMailSend
             sCLArgument = Replace(sCLArgument, "/message:", "ÿÿÿÿ____switch____ÿÿÿÿmessage:", 1, , CompareMethod.Text)
             sCLArgument = Replace(sCLArgument, "/body:", "ÿÿÿÿ____switch____ÿÿÿÿmessage:", 1, , CompareMethod.Text)
             sCLArgument = Replace(sCLArgument, "/altmessage:", "ÿÿÿÿ____switch____ÿÿÿÿaltmessage:", 1, , CompareMethod.Text)
-            sCLArgument = Replace(sCLArgument, "/altbody", "ÿÿÿÿ____switch____ÿÿÿÿaltmessage:", 1, , CompareMethod.Text)
+            sCLArgument = Replace(sCLArgument, "/altbody:", "ÿÿÿÿ____switch____ÿÿÿÿaltmessage:", 1, , CompareMethod.Text)
 
             sCLArgument = Replace(sCLArgument, "/smtp:", "ÿÿÿÿ____switch____ÿÿÿÿsmtp:", 1, , CompareMethod.Text)
             sCLArgument = Replace(sCLArgument, "/user:", "ÿÿÿÿ____switch____ÿÿÿÿuser:", 1, , CompareMethod.Text)
@@ -1239,8 +1239,9 @@ SaveRegistration:
 
         ConsoleWrite(sOut, False)
 
+        Dim objMsg As MailMessage = Nothing
         Try
-            Dim objMsg As MailMessage = New MailMessage
+            objMsg = New MailMessage
             With objMsg
                 If bEnableHTML Then .IsBodyHtml = True
                 ' An invalid From address throws here, and the outer Catch reports it as an error.
@@ -1253,7 +1254,7 @@ SaveRegistration:
                             If Not bRegistered And bUsingConfigFile Then
                                 If iTmp = 0 Then .To.Add(Utils.SuperTrim(sTo))
                             Else
-                                .To.Add(Utils.SuperTrim(sTo))
+                                If Not Utils.SuperTrim(sTo) = "" Then .To.Add(Utils.SuperTrim(sTo))
                             End If
                             iTmp += 1
                         Next
@@ -1435,8 +1436,8 @@ SaveRegistration:
             End If
 
             ' With /html plus /plain or /img, the message is built as two alternate views, plain
-            ' text first and HTML second, both ISO-8859-1 and 7-bit. Body is cleared at 1365 so
-            ' the content lives only in the views.
+            ' text first and HTML second, both UTF-8 and quoted-printable. Body is cleared at 1365
+            ' so the content lives only in the views.
             If (bEnableHTML And (bHTMLHasPlainText Or bEnableEmbeddedImages)) Then
                 Dim sAltBody As String = ""
                 If (bHasAlternateBody = False And bHasAlternateEmbedded = False) Then
@@ -1503,18 +1504,18 @@ SaveRegistration:
                 If (bHasAlternateBody = False And bHasAlternateEmbedded = False And bEnableEmbeddedImages) Then sAltBody = objMsg.Body
                 ' The signature is added when unregistered, with /showsig, or for a lite-edition
                 ' serial. It goes into both views, wrapped in <pre> for the HTML one.
-                Dim plainView As AlternateView = AlternateView.CreateAlternateViewFromString(sAltBody & IIf(Not bRegistered Or bShowSig Or bLiteEdition, sSignature, ""), System.Text.Encoding.GetEncoding("iso-8859-1"), MediaTypeNames.Text.Plain)
-                plainView.TransferEncoding = TransferEncoding.SevenBit
+                Dim plainView As AlternateView = AlternateView.CreateAlternateViewFromString(sAltBody & IIf(Not bRegistered Or bShowSig Or bLiteEdition, sSignature, ""), System.Text.Encoding.UTF8, MediaTypeNames.Text.Plain)
+                plainView.TransferEncoding = TransferEncoding.QuotedPrintable
                 objMsg.AlternateViews.Add(plainView)
                 objMsg.BodyEncoding = System.Text.Encoding.GetEncoding("iso-8859-1")
-                Dim htmlView As AlternateView = AlternateView.CreateAlternateViewFromString(objMsg.Body & IIf(Not bRegistered Or bShowSig Or bLiteEdition, "<br /><br /><pre>" & sSignature & "</pre>", ""), System.Text.Encoding.GetEncoding("iso-8859-1"), MediaTypeNames.Text.Html)
-                htmlView.TransferEncoding = TransferEncoding.SevenBit
+                Dim htmlView As AlternateView = AlternateView.CreateAlternateViewFromString(objMsg.Body & IIf(Not bRegistered Or bShowSig Or bLiteEdition, "<br /><br /><pre>" & sSignature & "</pre>", ""), System.Text.Encoding.UTF8, MediaTypeNames.Text.Html)
+                htmlView.TransferEncoding = TransferEncoding.QuotedPrintable
                 Try
 
-                    ' Linked images are attached only when at least one /embed: file was appended
-                    ' to the body and alFiles holds paths. The extension decides the media type;
-                    ' anything unlisted falls back to image/jpeg.
-                    If bHasEmbedded And bEnableHTML And alFiles.Count > 0 Then
+                    ' Linked images are attached whenever alFiles holds paths, from the body or from
+                    ' an /embed: file. The extension decides the media type; anything unlisted
+                    ' falls back to image/jpeg.
+                    If bEnableHTML And alFiles.Count > 0 Then
 
                         Dim mediaType As String = "image/jpeg"
                         For f As Integer = 0 To alFiles.Count - 1
@@ -1615,8 +1616,9 @@ SaveRegistration:
         End Try
 
         Try
-            ' Removes the temporary files recorded in aTempFiles by GetImagePathFromURL, whether
-            ' the send succeeded or failed.
+            ' Releases the message's open files, then removes the temporary files recorded in
+            ' aTempFiles by GetImagePathFromURL, whether the send succeeded, failed or was skipped.
+            If Not objMsg Is Nothing Then objMsg.Dispose()
             Utils.CleanTempFiles(aTempFiles)
         Catch ex As Exception
 

@@ -30,11 +30,12 @@ Public Class EZMailSendTests
     <Fact>
     Public Sub E3SendsHtmlWithAPlainTextAlternative()
         Dim m As String = Mark()
-        Send(NewDir(), "", "/to:bob@example.com", "/subject:" & m, "/message:<b>bold<\/b>", "/html", "/plain", "/altmessage:plain-words")
+        Send(NewDir(), "", "/to:bob@example.com", "/subject:" & m, "/message:<b>bold-Ж<\/b>", "/html", "/plain", "/altmessage:plain-é")
         Dim sMail As String = Message(m)
         Assert.Contains("Content-Type: multipart/alternative", sMail)
-        Assert.Matches("content-type: text/plain; charset=iso-8859-1\s+content-transfer-encoding: 7bit\s+plain-words\s", sMail)
-        Assert.Single(Regex.Matches(sMail, "content-type: text/html[^\n]*\s+content-transfer-encoding: 7bit\s+<b>bold</b>").Cast(Of Match))
+        ' Accented and non-Latin letters reach both views intact, as UTF-8.
+        Assert.Matches("content-type: text/plain; charset=utf-8\s+content-transfer-encoding: quoted-printable\s+plain-=C3=A9\s", sMail)
+        Assert.Single(Regex.Matches(sMail, "content-type: text/html[^\n]*\s+content-transfer-encoding: quoted-printable\s+<b>bold-=D0=96</b>").Cast(Of Match))
         Assert.Single(Regex.Matches(sMail, "content-type: text/html").Cast(Of Match))
     End Sub
 
