@@ -90,7 +90,7 @@ Module EZMailSend
         Dim alFiles As ArrayList = New ArrayList
         ' iUsingSSL records that /ssl or a saved SSL setting asked for SSL, separately from
         ' bUsingSSL, which /nossl can turn off.
-        Dim bSetSender As Boolean = False, bUsingSSL As Boolean = False, bNoSSL As Boolean = False, iUsingSSL As Boolean = False, bPause As Boolean = False, bSaveSettings As Boolean = False, bHasEmbedded As Boolean = False
+        Dim bSetSender As Boolean = False, bUsingSSL As Boolean = False, bNoSSL As Boolean = False, iUsingSSL As Boolean = False, bPause As Boolean = False, bSaveSettings As Boolean = False
         Dim sSignature As String = vbNewLine & vbNewLine & "___________________________________________________" & vbNewLine & "Sent with EZMailSend " & System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).ProductVersion & " by Example Vendor" & vbNewLine & "http://www.mailsender.example"
 
         Dim bHasSMTP As Boolean = False, bHasCC As Boolean = False, bHasBCC As Boolean = False, bHasAttach As Boolean = False, bHasTwoConfigs As Boolean = False, bDebugSend As Boolean = False, bDisplayCLHelp As Boolean = False, bHasSend As Boolean = False, bUsedLogSwitch As Boolean = False, bHasConfigFileSwitch As Boolean = False, bRegister As Boolean = False
@@ -1403,7 +1403,6 @@ SaveRegistration:
                                 End Try
 
                                 .Body = .Body & sEmbed
-                                bHasEmbedded = True
                             End If
 
                         Catch ex As Exception
@@ -1593,8 +1592,6 @@ SaveRegistration:
 
                 SaveSetting("Example Vendor\EZMailSend", "Settings", "stat_MailSent", CStr(CDbl(sMailSent) + 1))
 
-                ' Disposing the message releases the open attachment and linked-image files.
-                objMsg.Dispose()
                 ConsoleWriteLine(vbNewLine & "Success: The E-Mail has been sent" & vbNewLine, False)
             Else
                 ConsoleWriteLine(vbNewLine & "Mail not sent because EZMailSend is in debug mode without /DEBUGSEND." & vbNewLine, False)
@@ -1616,8 +1613,9 @@ SaveRegistration:
         End Try
 
         Try
-            ' Releases the message's open files, then removes the temporary files recorded in
-            ' aTempFiles by GetImagePathFromURL, whether the send succeeded, failed or was skipped.
+            ' Disposing the message releases its open attachment and linked-image files; then the
+            ' temporary files recorded in aTempFiles by GetImagePathFromURL are removed, whether
+            ' the send succeeded, failed or was skipped.
             If Not objMsg Is Nothing Then objMsg.Dispose()
             Utils.CleanTempFiles(aTempFiles)
         Catch ex As Exception
