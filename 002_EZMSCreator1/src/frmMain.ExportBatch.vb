@@ -2,11 +2,7 @@ Partial Public Class frmMain
 
     Inherits System.Windows.Forms.Form
 
-    'EZMailSend cmd line options
-
-    'Template File
-
-#Region "TAB2"
+#Region "Plain Text Alternative"
 
     ''' <summary>
     ''' Both boxes must be checked for /PLAIN to apply, so the second tab (page 1) is also enabled
@@ -73,10 +69,6 @@ Partial Public Class frmMain
 
 
     End Sub
-
-#End Region
-
-#Region "The 2 Save Dialogs"
 
 #End Region
 
@@ -176,7 +168,7 @@ Partial Public Class frmMain
 
 #End Region
 
-#Region "btnRemove5Attach"
+#Region "Attachments and Embedded Files"
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         'Remove from the list
