@@ -162,9 +162,9 @@ Module EZMailSend
 
         Do
             ' Every listed switch ends up as the split marker followed by its lowercased name. The
-            ' catch-all at 195 would give the same result, so the list matters in two places: the
+            ' catch-all below would give the same result, so the list matters in two places: the
             ' renames (/body: becomes message:, /altbody: becomes altmessage:) and the fact that it
-            ' runs before the escape step at 194. The comparison is case-insensitive, so "/TO:"
+            ' runs before the escape step below. The comparison is case-insensitive, so "/TO:"
             ' and "/to:" both match.
             sCLArgument = Replace(sCLArgument, "/to:", "ÿÿÿÿ____switch____ÿÿÿÿto:", 1, , CompareMethod.Text)
             sCLArgument = Replace(sCLArgument, "/from:", "ÿÿÿÿ____switch____ÿÿÿÿfrom:", 1, , CompareMethod.Text)
@@ -215,9 +215,9 @@ Module EZMailSend
             sCLArgument = Replace(sCLArgument, "/?", "ÿÿÿÿ____switch____ÿÿÿÿ?", 1, , CompareMethod.Text)
 
             ' An escaped slash is hidden behind its own marker so the catch-all below does not
-            ' split on it, and it is turned back into "/" at 236. This only protects a slash whose
-            ' following text is not a listed switch name, because those replacements have already
-            ' consumed their slash above.
+            ' split on it, and it is turned back into "/" after the split. This only protects a
+            ' slash whose following text is not a listed switch name, because those replacements
+            ' have already consumed their slash above.
             sCLArgument = Replace(sCLArgument, "\/", "ÿÿÿÿ____forwardslash____ÿÿÿÿ", 1, , CompareMethod.Text)
             sCLArgument = Replace(sCLArgument, "/", "ÿÿÿÿ____switch____ÿÿÿÿ", 1, , CompareMethod.Text)
 
@@ -289,14 +289,14 @@ Module EZMailSend
                 If Left(Utils.SuperTrim(LCase(saArgs(j))), Len("from:")) = "from:" Then
                     ' The settester marker appended to /from:, /smtp:, /user: and /pass: tells an
                     ' empty value apart from an absent switch. "/from:" with nothing after it
-                    ' leaves only the marker, which 577 reads as a request to clear the saved
+                    ' leaves only the marker, which /set reads as a request to clear the saved
                     ' field.
                     saArguments(0) = IIf(saArguments(0) <> Nothing, saArguments(0) & ";", "") & Right(saArgs(j), Len(saArgs(j)) - Len("from:")) & "ÿÿÿÿ____settester____ÿÿÿÿ"
                     bHasSend = True
                 End If
 
                 If Left(Utils.SuperTrim(LCase(saArgs(j))), Len("subject:")) = "subject:" Then
-                    ' Repeated /subject: parts are joined with a space; message parts at 253 are
+                    ' Repeated /subject: parts are joined with a space; message parts below are
                     ' joined with a literal "\n".
                     saArguments(2) = IIf(saArguments(2) <> Nothing, saArguments(2) & " ", "") & Right(saArgs(j), Len(saArgs(j)) - Len("subject:"))
                     bHasSend = True
@@ -313,7 +313,8 @@ Module EZMailSend
 
                 If Left(Utils.SuperTrim(LCase(saArgs(j))), Len("smtp:")) = "smtp:" Then
                     ' Giving /smtp:, /user:, /pass:, /logfile: or /config: twice in one pass sets
-                    ' bHasTwoConfigs. At 785 that leads to the help output instead of a send.
+                    ' bHasTwoConfigs. The required-field check then prints the help instead of
+                    ' sending.
                     If saArguments(4) <> Nothing Then bHasTwoConfigs = True
                     saArguments(4) = Right(saArgs(j), Len(saArgs(j)) - Len("smtp:")) & "ÿÿÿÿ____settester____ÿÿÿÿ"
                     bHasSend = True
@@ -431,8 +432,8 @@ Module EZMailSend
                         End If
                     End If
                 End If
-                ' A bare /logfile leaves slot 9 empty, so the default EZMailSend.log is chosen at
-                ' 733.
+                ' A bare /logfile leaves slot 9 empty, so the default EZMailSend.log is chosen
+                ' when the log file is resolved.
                 If Utils.SuperTrim(LCase(saArgs(j))) = "logfile" Then
                     bLogFile = True
                     bHasSend = True
@@ -691,10 +692,10 @@ SaveRegistration:
                 End If
             End If
 
-            ' A placeholder body lets the required-message check at 785 pass when only /embed: was
+            ' A placeholder body lets the required-message check pass when only /embed: was
             ' given. This is done only for registered users, so an unregistered run with only
-            ' /embed: gets the usage text. The placeholder is never sent; 1108 skips it and 1129
-            ' removes it.
+            ' /embed: gets the usage text. The placeholder is never sent: building the body skips
+            ' it and then removes it.
             If saArguments(3) = Nothing And (Not saArguments(12) = Nothing) And bRegistered Then saArguments(3) = "ÿÿÿÿ____embeddedfiles=true____ÿÿÿÿ"
             If saArguments(14) = Nothing And (Not saArguments(15) = Nothing) And bRegistered Then saArguments(14) = "ÿÿÿÿ____embeddedfiles=true____ÿÿÿÿ"
 
@@ -796,9 +797,9 @@ SaveRegistration:
             End If
         End If
 
-        ' From falls back to the address derived at 130. sUserName is cleared otherwise, so the
-        ' "(/FROM missing...)" note at 969 appears only when the fallback was used. If no address
-        ' could be derived, From stays empty and 785 shows the usage text.
+        ' From falls back to the address derived from the host name. sUserName is cleared
+        ' otherwise, so the "(/FROM missing...)" note in the summary appears only when the fallback
+        ' was used. If no address could be derived, From stays empty and the usage text is shown.
         If saArguments(0) = Nothing And Not bSetSender Then
             saArguments(0) = sUserName
         Else
@@ -881,8 +882,8 @@ SaveRegistration:
 
             sSetPort_Raw = CStr(iPort)
             ' With /set the port is written on every run, because bPortCheck is true whenever
-            ' iPort is 25. Port 25 is stored as an empty string, which the loader at 671 sees as
-            ' non-numeric, so the default stays.
+            ' iPort is 25. Port 25 is stored as an empty string, which the saved port's loader
+            ' sees as non-numeric, so the default stays.
             If Not sSetPort_Raw = 25 Or bPortCheck Then bSetPort_Raw = True : bSaveSettings = True
 
             sSetSSL_Raw = bUsingSSL.ToString
@@ -894,9 +895,9 @@ SaveRegistration:
                 If bSetFrom_Raw Then SaveSetting("Example Vendor\EZMailSend", "Settings", "SetFrom", sSetFrom_Raw)
                 If bSetSMTP_Raw Then SaveSetting("Example Vendor\EZMailSend", "Settings", "SetSMTP", sSetSMTP_Raw)
                 If bSetUser_Raw Then SaveSetting("Example Vendor\EZMailSend", "Settings", "SetUser", sSetUser_Raw)
-                ' The password is saved with an "ezms:" prefix through Utils.Encoder, which 661
-                ' relies on when reading it back. An empty /pass: stores "" and clears the
-                ' default.
+                ' The password is saved with an "ezms:" prefix through Utils.Encoder, which the
+                ' saved password's loader relies on when reading it back. An empty /pass: stores
+                ' "" and clears the default.
                 If bSetPass_Raw Then SaveSetting("Example Vendor\EZMailSend", "Settings", "SetPass", IIf(Len(sSetPass_Raw) > 0, Utils.Encoder("ezms:" & sSetPass_Raw, False), ""))
                 If bSetPort_Raw Then SaveSetting("Example Vendor\EZMailSend", "Settings", "SetPort", IIf(Not sSetPort_Raw = 25, sSetPort_Raw, ""))
                 If bSetSSL_Raw Then SaveSetting("Example Vendor\EZMailSend", "Settings", "SetSSL", sSetSSL_Raw)
@@ -1140,8 +1141,7 @@ SaveRegistration:
         If Not saArguments(12) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(12))) > 0 Then sOut = sOut & "  Embedded:    " & IIf(bRegistered, Utils.SuperTrim(saArguments(12)), "Feature Disabled, Please Register!") & vbNewLine : If Not bRegistered Then saArguments(12) = Nothing
         If Not saArguments(15) = Nothing And bHasAlternateEmbedded AndAlso Len(Utils.SuperTrim(saArguments(15))) > 0 Then sOut = sOut & "  Alt Embed:   " & IIf(bRegistered, Utils.SuperTrim(saArguments(15)), "Feature Disabled, Please Register!") & vbNewLine : If Not bRegistered Then saArguments(15) = Nothing : bHasAlternateEmbedded = False
 
-        ' Unknown priority words fall back to Normal, both here and when the message is built at
-        ' 1131.
+        ' Unknown priority words fall back to Normal, both here and when the message is built.
         If Not saArguments(10) = Nothing Then
             sPriority = "Normal"
             Select Case LCase(Utils.SuperTrim(saArguments(10)))
@@ -1197,7 +1197,8 @@ SaveRegistration:
                             Dim HeaderParts() As String = Split(sHeader, "=")
                             If HeaderParts.Length = 2 Then
                                 ' This string is for the summary only. The real header list is
-                                ' split again from slot 16 at 1149, under the same one-"=" rule.
+                                ' split again from slot 16 when the message is built, under the
+                                ' same one-"=" rule.
                                 sHeadersStr = sHeadersStr & IIf(Not sHeadersStr = "", ";", "") & HeaderParts(0) & "=" & HeaderParts(1)
                             End If
                         End If
@@ -1224,7 +1225,7 @@ SaveRegistration:
 
         If bUsingEnv Then sOut = sOut & "  Enviroment:  On" & vbNewLine
 
-        ' /quiet is cancelled for unregistered runs before the summary is printed at 1082.
+        ' /quiet is cancelled for unregistered runs before the summary is printed.
         If bQuiet Then sOut = sOut & "  Quiet Mode:  " & IIf(bRegistered, "Enabled", "Feature Disabled, Please Register!") & vbNewLine : If Not bRegistered Then bQuiet = False
 
         If bDebug Then
@@ -1282,7 +1283,7 @@ SaveRegistration:
                                     If Not alFiles.Contains(newpath.ToLower) Then alFiles.Add(newpath.ToLower)
                                     ' Only image extensions get their reference rewritten to
                                     ' "cid:<lowercased file name>@<MD5 of lowercased path>". This
-                                    ' must stay identical to the ContentId built at 1355, or the
+                                    ' must stay identical to the linked image's ContentId, or the
                                     ' HTML will not find its linked image.
                                     If LCase(Path.GetExtension(newpath)) = ".gif" Or LCase(Path.GetExtension(newpath)) = ".jpg" Or LCase(Path.GetExtension(newpath)) = ".jpeg" Or LCase(Path.GetExtension(newpath)) = ".png" Or LCase(Path.GetExtension(newpath)) = ".tif" Or LCase(Path.GetExtension(newpath)) = ".tiff" Or LCase(Path.GetExtension(newpath)) = ".ico" Then .Body = Replace(.Body, Trim(asImages(i).ToString), "cid:" & Path.GetFileName(Utils.SuperTrim(newpath.ToLower)) & "@" & Utils.GenerateMD5(newpath.ToLower))
                                 End If
@@ -1349,7 +1350,7 @@ SaveRegistration:
                     Dim aAttachments() As String = Split(Utils.SuperTrim(saArguments(8)), ";")
                     For Each sAttach As String In aAttachments
                         ' A missing attachment throws here and aborts the whole send through the
-                        ' outer Catch. Missing /embed: files, by contrast, are skipped at 1192.
+                        ' outer Catch. Missing /embed: files, by contrast, are skipped.
                         .Attachments.Add(New System.Net.Mail.Attachment(Utils.SuperTrim(sAttach)))
                     Next
                 End If
@@ -1414,7 +1415,7 @@ SaveRegistration:
             End With
 
             ' A second expansion is needed because the embedded file contents were not part of the
-            ' command line expanded at 197.
+            ' command line expanded above.
             If bUsingEnv Then
                 For Each sVar In Environment.GetEnvironmentVariables
                     objMsg.Body = Replace(objMsg.Body, "%" & sVar.Key & "%", sVar.Value, 1, , CompareMethod.Text)
@@ -1435,8 +1436,8 @@ SaveRegistration:
             End If
 
             ' With /html plus /plain or /img, the message is built as two alternate views, plain
-            ' text first and HTML second, both UTF-8 and quoted-printable. Body is cleared at 1365
-            ' so the content lives only in the views.
+            ' text first and HTML second, both UTF-8 and quoted-printable. Body is then cleared so
+            ' the content lives only in the views.
             If (bEnableHTML And (bHTMLHasPlainText Or bEnableEmbeddedImages)) Then
                 Dim sAltBody As String = ""
                 If (bHasAlternateBody = False And bHasAlternateEmbedded = False) Then
@@ -1541,9 +1542,9 @@ SaveRegistration:
                                 End Select
 
                                 Dim logo As New LinkedResource(Utils.SuperTrim(sFileName), mediaType)
-                                ' Built exactly like the cid: references written into the body at
-                                ' 1120 and 1219. Both sides lowercase the path before hashing, so
-                                ' the case of a file name cannot break the link.
+                                ' Built exactly like the cid: references written into the body and
+                                ' the embedded files. Both sides lowercase the path before
+                                ' hashing, so the case of a file name cannot break the link.
                                 logo.ContentId = Path.GetFileName(Utils.SuperTrim(alFiles(f).ToString.ToLower)) & "@" & Utils.GenerateMD5(alFiles(f).ToString.ToLower)
                                 htmlView.LinkedResources.Add(logo)
                             End If
@@ -1566,7 +1567,7 @@ SaveRegistration:
             Dim smtp As Object = New SmtpClient(saArguments(4))
             If Not iPort = 25 Then smtp.Port = iPort
             If bUsingSSL Then smtp.EnableSsl = True
-            ' iHasTwoConfigs counts how many of user and password were non-empty at 987 and 988.
+            ' iHasTwoConfigs counts how many of user and password were non-empty in the summary.
             ' Credentials are set only when both are present; one alone sends without
             ' authentication.
             If iHasTwoConfigs = 2 Then

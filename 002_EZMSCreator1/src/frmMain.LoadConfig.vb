@@ -26,7 +26,7 @@ Partial Public Class frmMain
         Dim s9 As String
 
         Try
-            ' Each known switch loses its slash and gets a marker in front, so the split at 107
+            ' Each known switch loses its slash and gets a marker in front, so the split below
             ' starts a new segment at every switch. CompareMethod.Text makes the match
             ' case-insensitive, so "/TO:" is found too.
             sConfigStr = Replace(sConfigStr, "/to:", "ÿÿÿÿ____switch____ÿÿÿÿto:", 1, -1, CompareMethod.Text)
@@ -50,7 +50,7 @@ Partial Public Class frmMain
             sConfigStr = Replace(sConfigStr, "/headers:", "ÿÿÿÿ____switch____ÿÿÿÿheaders:", 1, -1, CompareMethod.Text)
             sConfigStr = Replace(sConfigStr, "/xheaders:", "ÿÿÿÿ____switch____ÿÿÿÿxheaders:", 1, -1, CompareMethod.Text)
 
-            ' A bare /logfile gives a segment with no colon, which the "logfile:" test at 235 does
+            ' A bare /logfile gives a segment with no colon, which the "logfile:" test below does
             ' not match.
             sConfigStr = Replace(sConfigStr, "/logfile", "ÿÿÿÿ____switch____ÿÿÿÿlogfile", 1, -1, CompareMethod.Text)
             sConfigStr = Replace(sConfigStr, "/logappend", "ÿÿÿÿ____switch____ÿÿÿÿlogappend", 1, -1, CompareMethod.Text)
@@ -203,7 +203,7 @@ Partial Public Class frmMain
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("xheaders:")) = "xheaders:" Then
                     s = SuperTrim(Mid(sArray(i), Len("xheaders:") + 1, Len(sArray(i)) - (Len("xheaders:") - 1)))
                     sOTHSTR = s
-                    ' May be cleared again at 334 when headers: is also present.
+                    ' May be cleared again below when headers: is also present.
                     cbPrepend.Checked = True
                 End If
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("message:")) = "message:" Then
