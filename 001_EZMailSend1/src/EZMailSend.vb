@@ -88,16 +88,16 @@ Module EZMailSend
         Dim iPort As Integer = 25
         Dim bLiteEdition As Boolean = False, bHasAlternateBody As Boolean = False, bHasAlternateEmbedded As Boolean = False, bEnableEmbeddedImages As Boolean = False, bAllowRemoteImages As Boolean = False
         Dim alFiles As ArrayList = New ArrayList
-        ' iUsingSSL records that /ssl or a saved SSL setting asked for SSL, separately from
+        ' bRequestedSSL records that /ssl or a saved SSL setting asked for SSL, separately from
         ' bUsingSSL, which /nossl can turn off.
-        Dim bSetSender As Boolean = False, bUsingSSL As Boolean = False, bNoSSL As Boolean = False, iUsingSSL As Boolean = False, bPause As Boolean = False, bSaveSettings As Boolean = False
+        Dim bSetSender As Boolean = False, bUsingSSL As Boolean = False, bNoSSL As Boolean = False, bRequestedSSL As Boolean = False, bPause As Boolean = False, bSaveSettings As Boolean = False
         Dim sSignature As String = vbNewLine & vbNewLine & "___________________________________________________" & vbNewLine & "Sent with EZMailSend " & System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).ProductVersion & " by Example Vendor" & vbNewLine & "http://www.mailsender.example"
 
         Dim bHasSMTP As Boolean = False, bHasCC As Boolean = False, bHasBCC As Boolean = False, bHasAttach As Boolean = False, bHasTwoConfigs As Boolean = False, bDebugSend As Boolean = False, bDisplayCLHelp As Boolean = False, bHasSend As Boolean = False, bUsedLogSwitch As Boolean = False, bHasConfigFileSwitch As Boolean = False, bRegister As Boolean = False
-        Dim bKeyCheck As Boolean = False, bSMTPCheck As Boolean = False, bUserCheck As Boolean = False, bPassCheck As Boolean = False, bPortCheck As Boolean = False, bSSLCheck As Boolean = False
+        Dim bFromCheck As Boolean = False, bSMTPCheck As Boolean = False, bUserCheck As Boolean = False, bPassCheck As Boolean = False, bPortCheck As Boolean = False, bSSLCheck As Boolean = False
         Dim bUsingEnv As Boolean
         Dim sVar As Object
-        Dim iHasTwoConfigs As Object
+        Dim iCredentials As Integer
         Dim saArgs() As String
         Dim saArguments() As String = Nothing
         Dim j As Integer
@@ -410,7 +410,7 @@ Module EZMailSend
                 End If
                 If Utils.SuperTrim(LCase(saArgs(j))) = "ssl" Then
                     bUsingSSL = True
-                    iUsingSSL = True
+                    bRequestedSSL = True
                 End If
                 If Utils.SuperTrim(LCase(saArgs(j))) = "nossl" Then
                     bNoSSL = True
@@ -656,7 +656,7 @@ SaveRegistration:
                 End
             End If
 
-            bKeyCheck = False
+            bFromCheck = False
             bSMTPCheck = False
             bUserCheck = False
             bPassCheck = False
@@ -665,13 +665,13 @@ SaveRegistration:
 
             ' An empty /from:, /smtp:, /user: or /pass: under /set leaves only the marker. These
             ' flags mark the field to be saved as blank, clearing the stored default.
-            If bSetSender And Utils.SuperTrim(saArguments(0)) = "ÿÿÿÿ____settester____ÿÿÿÿ" Then bKeyCheck = True
+            If bSetSender And Utils.SuperTrim(saArguments(0)) = "ÿÿÿÿ____settester____ÿÿÿÿ" Then bFromCheck = True
             If bSetSender And Utils.SuperTrim(saArguments(4)) = "ÿÿÿÿ____settester____ÿÿÿÿ" Then bSMTPCheck = True
             If bSetSender And Utils.SuperTrim(saArguments(5)) = "ÿÿÿÿ____settester____ÿÿÿÿ" Then bUserCheck = True
             If bSetSender And Utils.SuperTrim(saArguments(6)) = "ÿÿÿÿ____settester____ÿÿÿÿ" Then bPassCheck = True
             ' /nossl under /set marks the SSL setting for saving so that a stored "True" can be
             ' overwritten with "False".
-            If bSetSender And (Not bUsingSSL And iUsingSSL Or bNoSSL) Then bSSLCheck = True
+            If bSetSender And (Not bUsingSSL And bRequestedSSL Or bNoSSL) Then bSSLCheck = True
             If bSetSender And iPort = 25 Then bPortCheck = True
             ' The loop stops one short of slot 17; /xheaders: values never carry the settester
             ' marker.
@@ -734,66 +734,65 @@ SaveRegistration:
             End If
         Loop
 
-        Dim s_sFile As String = Nothing
+        Dim sSetting As String = Nothing
         ' Saved defaults fill a field only when the command line or config gave nothing for it and
         ' /set is not in effect; the blocks below for SMTP, user and password follow the same
         ' rule.
         If saArguments(0) = Nothing And Not bSetSender Then
-            s_sFile = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetFrom", Nothing))
-            If Not s_sFile = Nothing And Len(s_sFile) > 0 Then
-                saArguments(0) = s_sFile
+            sSetting = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetFrom", Nothing))
+            If Not sSetting = Nothing And Len(sSetting) > 0 Then
+                saArguments(0) = sSetting
             End If
         End If
 
-        s_sFile = Nothing
+        sSetting = Nothing
         If saArguments(4) = Nothing And Not bSetSender Then
-            s_sFile = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetSMTP", Nothing))
-            If Not s_sFile = Nothing And Len(s_sFile) > 0 Then
-                saArguments(4) = s_sFile
+            sSetting = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetSMTP", Nothing))
+            If Not sSetting = Nothing And Len(sSetting) > 0 Then
+                saArguments(4) = sSetting
             End If
         End If
 
-        s_sFile = Nothing
+        sSetting = Nothing
         If saArguments(5) = Nothing And Not bSetSender Then
-            s_sFile = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetUser", Nothing))
-            If Not s_sFile = Nothing And Len(s_sFile) > 0 Then
-                saArguments(5) = s_sFile
+            sSetting = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetUser", Nothing))
+            If Not sSetting = Nothing And Len(sSetting) > 0 Then
+                saArguments(5) = sSetting
             End If
         End If
 
-        s_sFile = Nothing
+        sSetting = Nothing
         If saArguments(6) = Nothing And Not bSetSender Then
-            s_sFile = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetPass", Nothing))
-            If Not s_sFile = Nothing And Len(s_sFile) > 0 Then
-                Dim sTest As String = ""
-                sTest = Utils.Encoder(s_sFile, True)
+            sSetting = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetPass", Nothing))
+            If Not sSetting = Nothing And Len(sSetting) > 0 Then
+                Dim sDecoded As String = Utils.Encoder(sSetting, True)
                 ' The stored password is decoded with Utils.Encoder and its "ezms:" prefix is
                 ' removed. If the decoded text lacks the prefix, the stored value is used as it
                 ' stands.
-                If Mid(sTest, 1, Len("ezms:")) = "ezms:" Then
-                    s_sFile = Replace(sTest, "ezms:", "", 1, 1)
+                If Mid(sDecoded, 1, Len("ezms:")) = "ezms:" Then
+                    sSetting = Replace(sDecoded, "ezms:", "", 1, 1)
                 End If
-                saArguments(6) = s_sFile
+                saArguments(6) = sSetting
             End If
         End If
 
-        s_sFile = Nothing
+        sSetting = Nothing
         ' The saved port is applied only while iPort is still 25. An explicit /port:25 therefore
         ' cannot override a different saved port.
         If iPort = 25 And Not bSetSender Then
-            s_sFile = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetPort", CStr(25)))
-            If IsNumeric(s_sFile) Then
-                If (Val(s_sFile) >= 0 And Val(s_sFile) <= 65535) Then iPort = CInt(Val(s_sFile))
+            sSetting = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetPort", "25"))
+            If IsNumeric(sSetting) Then
+                If (Val(sSetting) >= 0 And Val(sSetting) <= 65535) Then iPort = CInt(Val(sSetting))
             End If
         End If
 
-        s_sFile = Nothing
+        sSetting = Nothing
         ' The saved SSL setting is read only when neither /ssl nor /nossl was given.
-        If Not iUsingSSL And Not bSetSender And Not bNoSSL Then
-            s_sFile = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetSSL", "False"))
-            If Trim(s_sFile.ToLower) = "true" Then
+        If Not bRequestedSSL And Not bSetSender And Not bNoSSL Then
+            sSetting = Utils.SuperTrim(GetSetting("Example Vendor\EZMailSend", "Settings", "SetSSL", "False"))
+            If Trim(sSetting.ToLower) = "true" Then
                 bUsingSSL = True
-                iUsingSSL = True
+                bRequestedSSL = True
             End If
         End If
 
@@ -869,7 +868,7 @@ SaveRegistration:
             sSetFrom_Raw = Utils.SuperTrim(saArguments(0))
             ' A field is saved when a value was given or when it was given empty, which clears the
             ' stored default.
-            If Not sSetFrom_Raw = Nothing Or bKeyCheck Then bSetFrom_Raw = True : bSaveSettings = True
+            If Not sSetFrom_Raw = Nothing Or bFromCheck Then bSetFrom_Raw = True : bSaveSettings = True
 
             sSetSMTP_Raw = Utils.SuperTrim(saArguments(4))
             If Not sSetSMTP_Raw = Nothing Or bSMTPCheck Then bSetSMTP_Raw = True : bSaveSettings = True
@@ -888,7 +887,7 @@ SaveRegistration:
 
             sSetSSL_Raw = bUsingSSL.ToString
             If bNoSSL Then sSetSSL_Raw = "False" : bSSLCheck = True
-            If iUsingSSL Or bSSLCheck Then bSetSSL_Raw = True : bSaveSettings = True
+            If bRequestedSSL Or bSSLCheck Then bSetSSL_Raw = True : bSaveSettings = True
 
             If bSaveSettings Then
 
@@ -1129,11 +1128,11 @@ SaveRegistration:
         If bHasAlternateBody And Not saArguments(14) = Nothing Then sOut = sOut & "  Alt Message: " & IIf(Not saArguments(14) = "ÿÿÿÿ____embeddedfiles=true____ÿÿÿÿ", IIf(Len(Utils.SuperTrim(saArguments(14)).Replace(vbNewLine, " ")) < 62, Utils.SuperTrim(saArguments(14).Replace(vbNewLine, " ")), Left(Utils.SuperTrim(saArguments(14)).Replace(vbNewLine, " "), 61) & "..."), "(using embedded file(s) as message)") & vbNewLine
 
         If Not saArguments(4) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(4))) > 0 Then bHasSMTP = True : sOut = sOut & "  SMTP Server: " & Utils.SuperTrim(saArguments(4)) & IIf(Not sHasDefaultSMTP = Nothing, " (/SMTP missing, localhost used)", "") & vbNewLine : If Not iPort = 25 Then sOut = sOut & "  SMTP Port:   " & CStr(iPort) & vbNewLine
-        iHasTwoConfigs = 0
-        If Not saArguments(5) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(5))) > 0 Then iHasTwoConfigs += 1 : sOut = sOut & "  SMTP User:   " & Utils.SuperTrim(saArguments(5)) & vbNewLine
-        If Not saArguments(6) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(6))) > 0 Then iHasTwoConfigs += 1 : sOut = sOut & "  SMTP Pass:   " & "*".PadRight(Len(Utils.SuperTrim(saArguments(6))), "*"c) & vbNewLine
+        iCredentials = 0
+        If Not saArguments(5) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(5))) > 0 Then iCredentials += 1 : sOut = sOut & "  SMTP User:   " & Utils.SuperTrim(saArguments(5)) & vbNewLine
+        If Not saArguments(6) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(6))) > 0 Then iCredentials += 1 : sOut = sOut & "  SMTP Pass:   " & "*".PadRight(Len(Utils.SuperTrim(saArguments(6))), "*"c) & vbNewLine
 
-        If iUsingSSL Or bNoSSL Then sOut = sOut & "  Using SSL:   " & IIf(bUsingSSL, "On", "Off") & vbNewLine
+        If bRequestedSSL Or bNoSSL Then sOut = sOut & "  Using SSL:   " & IIf(bUsingSSL, "On", "Off") & vbNewLine
 
         If Not saArguments(8) = Nothing AndAlso Len(Utils.SuperTrim(saArguments(8))) > 0 Then bHasAttach = True : sOut = sOut & "  Attachments: " & Utils.SuperTrim(saArguments(8)) & vbNewLine
         ' /embed: and /altembed: are likewise dropped for unregistered runs after the summary line
@@ -1250,14 +1249,14 @@ SaveRegistration:
 
                 If Not bHasSeparateTos Then
                     If InStr(saArguments(1), ";") > 0 Then
-                        Dim iTmp As Integer = 0
+                        Dim iEntry As Integer = 0
                         For Each sTo As String In Split(Utils.SuperTrim(saArguments(1)), ";")
                             If Not bRegistered And bUsingConfigFile Then
-                                If iTmp = 0 Then .To.Add(Utils.SuperTrim(sTo))
+                                If iEntry = 0 Then .To.Add(Utils.SuperTrim(sTo))
                             Else
                                 If Not Utils.SuperTrim(sTo) = "" Then .To.Add(Utils.SuperTrim(sTo))
                             End If
-                            iTmp += 1
+                            iEntry += 1
                         Next
                     Else
                         .To.Add(Utils.SuperTrim(saArguments(1)))
@@ -1327,14 +1326,14 @@ SaveRegistration:
                 End If
 
                 If bHasCC Then
-                    Dim iTmp As Integer = 0
+                    Dim iAdded As Integer = 0
                     For Each sTo As String In Split(Utils.SuperTrim(saArguments(7)), ";")
                         If Not bRegistered And bUsingConfigFile Then
                             ' Same one-recipient limit for CC under the same conditions. Otherwise
                             ' empty entries from stray semicolons are skipped.
-                            If iTmp = 0 Then .CC.Add(Utils.SuperTrim(sTo)) : iTmp += 1
+                            If iAdded = 0 Then .CC.Add(Utils.SuperTrim(sTo)) : iAdded += 1
                         Else
-                            If Not Utils.SuperTrim(sTo) = "" Then .CC.Add(Utils.SuperTrim(sTo)) : iTmp += 1
+                            If Not Utils.SuperTrim(sTo) = "" Then .CC.Add(Utils.SuperTrim(sTo)) : iAdded += 1
                         End If
                     Next
                 End If
@@ -1541,12 +1540,12 @@ SaveRegistration:
                                         mediaType = "image/jpeg"
                                 End Select
 
-                                Dim logo As New LinkedResource(Utils.SuperTrim(sFileName), mediaType)
+                                Dim linkedImage As New LinkedResource(Utils.SuperTrim(sFileName), mediaType)
                                 ' Built exactly like the cid: references written into the body and
                                 ' the embedded files. Both sides lowercase the path before
                                 ' hashing, so the case of a file name cannot break the link.
-                                logo.ContentId = Path.GetFileName(Utils.SuperTrim(alFiles(f).ToString.ToLower)) & "@" & Utils.GenerateMD5(alFiles(f).ToString.ToLower)
-                                htmlView.LinkedResources.Add(logo)
+                                linkedImage.ContentId = Path.GetFileName(Utils.SuperTrim(alFiles(f).ToString.ToLower)) & "@" & Utils.GenerateMD5(alFiles(f).ToString.ToLower)
+                                htmlView.LinkedResources.Add(linkedImage)
                             End If
                         Next
                     End If
@@ -1564,16 +1563,15 @@ SaveRegistration:
                 If Not bRegistered Or bShowSig Or bLiteEdition Then objMsg.Body = objMsg.Body & IIf(bEnableHTML, "<br /><br /><pre>", "") & sSignature & IIf(bEnableHTML, "</pre>", "")
             End If
             ' The SMTP port is set only when it differs from 25, the SmtpClient default.
-            Dim smtp As Object = New SmtpClient(saArguments(4))
+            Dim smtp As New SmtpClient(saArguments(4))
             If Not iPort = 25 Then smtp.Port = iPort
             If bUsingSSL Then smtp.EnableSsl = True
-            ' iHasTwoConfigs counts how many of user and password were non-empty in the summary.
+            ' iCredentials counts how many of user and password were non-empty in the summary.
             ' Credentials are set only when both are present; one alone sends without
             ' authentication.
-            If iHasTwoConfigs = 2 Then
+            If iCredentials = 2 Then
                 smtp.UseDefaultCredentials = False
-                Dim authInfo As Object = New System.Net.NetworkCredential(Utils.SuperTrim(saArguments(5)), Utils.SuperTrim(saArguments(6)))
-                smtp.Credentials = authInfo
+                smtp.Credentials = New NetworkCredential(Utils.SuperTrim(saArguments(5)), Utils.SuperTrim(saArguments(6)))
             End If
 
             ' /debug alone builds the whole message but never sends it. With /debugsend it waits
@@ -1589,7 +1587,7 @@ SaveRegistration:
 
                 Dim sMailSent As String = GetSetting("Example Vendor\EZMailSend", "Settings", "stat_MailSent", "0")
                 ' A missing, non-numeric or negative stored counter restarts the count from 0.
-                If Not IsNumeric(sMailSent) Or Val(sMailSent) < 0 Then sMailSent = CStr(0)
+                If Not IsNumeric(sMailSent) Or Val(sMailSent) < 0 Then sMailSent = "0"
 
                 SaveSetting("Example Vendor\EZMailSend", "Settings", "stat_MailSent", CStr(CDbl(sMailSent) + 1))
 
