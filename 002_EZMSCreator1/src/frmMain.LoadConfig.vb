@@ -8,22 +8,13 @@ Partial Public Class frmMain
     Public Sub LoadConfig(ByVal sConfigStr As String)
         Dim i As Object
         Dim ListItem As Object
-        Dim sOTHSTR As String
-        Dim sHeaders As String
+        Dim sXHeadersSwitch As String
+        Dim sHeadersSwitch As String
         Dim sArray() As String
-        Dim sArray2() As String
+        Dim saItems() As String
+        Dim sItem As String
         Dim s As String
         Dim sTemp As String
-        Dim sArray3() As String
-        Dim s2 As String
-        Dim sArray4() As String
-        Dim s3 As String
-        Dim sArray6() As String
-        Dim s5 As String
-        Dim sArray8() As String
-        Dim s7 As String
-        Dim sArray10() As String
-        Dim s9 As String
 
         Try
             ' Each known switch loses its slash and gets a marker in front, so the split below
@@ -108,8 +99,8 @@ Partial Public Class frmMain
             txtHeaders.ForeColor = SystemColors.GrayText
             cbRemote.Checked = False
 
-            sHeaders = ""
-            sOTHSTR = ""
+            sHeadersSwitch = ""
+            sXHeadersSwitch = ""
 
             ' The piece before the first switch is also tested. An empty string yields one empty
             ' piece, which matches nothing.
@@ -128,9 +119,9 @@ Partial Public Class frmMain
                     ' InStr gives a position, and non-zero counts as True. Every piece is added as
                     ' is, empty ones included, so "a;b;" adds three items.
                     If InStr(s, ";") Then
-                        sArray2 = Split(s, ";")
-                        For Each sTemp In sArray2
-                            lstTO.Items.Add(sTemp)
+                        saItems = Split(s, ";")
+                        For Each sItem In saItems
+                            lstTO.Items.Add(sItem)
                         Next
                     Else
                         lstTO.Items.Add(s)
@@ -139,9 +130,9 @@ Partial Public Class frmMain
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("cc:")) = "cc:" Then
                     s = SuperTrim(Mid(sArray(i), Len("cc:") + 1, Len(sArray(i)) - (Len("cc:") - 1)))
                     If InStr(s, ";") Then
-                        sArray3 = Split(s, ";")
-                        For Each s2 In sArray3
-                            lstCC.Items.Add(s2)
+                        saItems = Split(s, ";")
+                        For Each sItem In saItems
+                            lstCC.Items.Add(sItem)
                         Next
                     Else
                         lstCC.Items.Add(s)
@@ -150,9 +141,9 @@ Partial Public Class frmMain
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("bcc:")) = "bcc:" Then
                     s = SuperTrim(Mid(sArray(i), Len("bcc:") + 1, Len(sArray(i)) - (Len("bcc:") - 1)))
                     If InStr(s, ";") Then
-                        sArray4 = Split(s, ";")
-                        For Each s3 In sArray4
-                            lstBCC.Items.Add(s3)
+                        saItems = Split(s, ";")
+                        For Each sItem In saItems
+                            lstBCC.Items.Add(sItem)
                         Next
                     Else
                         lstBCC.Items.Add(s)
@@ -161,9 +152,9 @@ Partial Public Class frmMain
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("attach:")) = "attach:" Then
                     s = SuperTrim(Mid(sArray(i), Len("attach:") + 1, Len(sArray(i)) - (Len("attach:") - 1)))
                     If InStr(s, ";") Then
-                        sArray6 = Split(s, ";")
-                        For Each s5 In sArray6
-                            lstAttach.Items.Add(s5)
+                        saItems = Split(s, ";")
+                        For Each sItem In saItems
+                            lstAttach.Items.Add(sItem)
                         Next
                     Else
                         lstAttach.Items.Add(s)
@@ -172,9 +163,9 @@ Partial Public Class frmMain
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("embed:")) = "embed:" Then
                     s = SuperTrim(Mid(sArray(i), Len("embed:") + 1, Len(sArray(i)) - (Len("embed:") - 1)))
                     If InStr(s, ";") Then
-                        sArray8 = Split(s, ";")
-                        For Each s7 In sArray8
-                            lstEmbed.Items.Add(s7)
+                        saItems = Split(s, ";")
+                        For Each sItem In saItems
+                            lstEmbed.Items.Add(sItem)
                         Next
                     Else
                         lstEmbed.Items.Add(s)
@@ -183,9 +174,9 @@ Partial Public Class frmMain
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("altembed:")) = "altembed:" Then
                     s = SuperTrim(Mid(sArray(i), Len("altembed:") + 1, Len(sArray(i)) - (Len("altembed:") - 1)))
                     If InStr(s, ";") Then
-                        sArray10 = Split(s, ";")
-                        For Each s9 In sArray10
-                            lstEmbed.Items.Add("ALTEMBED: " & s9)
+                        saItems = Split(s, ";")
+                        For Each sItem In saItems
+                            lstEmbed.Items.Add("ALTEMBED: " & sItem)
                         Next
                     Else
                         lstEmbed.Items.Add("ALTEMBED: " & s)
@@ -198,11 +189,11 @@ Partial Public Class frmMain
                 End If
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("headers:")) = "headers:" Then
                     s = SuperTrim(Mid(sArray(i), Len("headers:") + 1, Len(sArray(i)) - (Len("headers:") - 1)))
-                    sHeaders = s
+                    sHeadersSwitch = s
                 End If
                 If Mid(SuperTrim(LCase(sArray(i))), 1, Len("xheaders:")) = "xheaders:" Then
                     s = SuperTrim(Mid(sArray(i), Len("xheaders:") + 1, Len(sArray(i)) - (Len("xheaders:") - 1)))
-                    sOTHSTR = s
+                    sXHeadersSwitch = s
                     ' May be cleared again below when headers: is also present.
                     cbPrepend.Checked = True
                 End If
@@ -282,12 +273,12 @@ Partial Public Class frmMain
                     cbEnv.Checked = True
                 End If
             Next
-            ' Tab 1 is enabled only when HTML and plain are both ticked. The ElseIf is simply the
+            ' TabPage2 is enabled only when HTML and plain are both ticked. The ElseIf is simply the
             ' opposite case.
             If cbHTML.Checked = False Or cbPlain.Checked = False Then
-                Me.TabControl1.TabPages(1).Enabled = False
+                TabPage2.Enabled = False
             ElseIf cbHTML.Checked = True And cbPlain.Checked = True Then
-                Me.TabControl1.TabPages(1).Enabled = True
+                TabPage2.Enabled = True
             End If
             ' Authentication is ticked only when both server and user name were given.
             If txtSMTP.Text <> "" And txtUser.Text <> "" Then cbSMTPAuth.Checked = True
@@ -353,19 +344,19 @@ Partial Public Class frmMain
             If cbIMG.Checked = False And cbRemote.Checked Then
                 cbRemote.Checked = False
             End If
-            If sOTHSTR = "" And sHeaders <> "" Then
-                txtHeaders.Text = sHeaders
+            If sXHeadersSwitch = "" And sHeadersSwitch <> "" Then
+                txtHeaders.Text = sHeadersSwitch
                 txtHeaders.ForeColor = SystemColors.ControlText
-            ElseIf sOTHSTR <> "" And sHeaders = "" Then
-                txtHeaders.Text = sOTHSTR
+            ElseIf sXHeadersSwitch <> "" And sHeadersSwitch = "" Then
+                txtHeaders.Text = sXHeadersSwitch
                 cbPrepend.Checked = True
                 txtHeaders.ForeColor = SystemColors.ControlText
-            ElseIf sOTHSTR <> "" And sHeaders <> "" Then
+            ElseIf sXHeadersSwitch <> "" And sHeadersSwitch <> "" Then
                 ' A ";" is put in front so every entry gets "X-". For example, xheaders "A=1;B=2"
                 ' becomes ";X-A=1;X-B=2". Appended to headers "H=v", it gives "H=v;X-A=1;X-B=2".
-                sOTHSTR = Replace(";" + sOTHSTR, ";", ";X-")
-                sHeaders = sHeaders & sOTHSTR
-                txtHeaders.Text = sHeaders
+                sXHeadersSwitch = Replace(";" + sXHeadersSwitch, ";", ";X-")
+                sHeadersSwitch = sHeadersSwitch & sXHeadersSwitch
+                txtHeaders.Text = sHeadersSwitch
                 cbPrepend.Checked = False
                 txtHeaders.ForeColor = SystemColors.ControlText
                 MsgBox("Notice: You are using the /HEADERS: and /XHEADERS: options together." & vbCrLf & vbCrLf & "The headers in /XHEADERS: have been prepended with ""X-"" automatically and the ""Prepend ""X-"" option has been deselected." & vbCrLf & vbCrLf & "To combine /HEADERS: and /XHEADERS: options in the future simply prepend the headers that need ""X-"" manually and leave the ""Prepend ""X-"" option deselected.", MsgBoxStyle.Information)
