@@ -83,13 +83,13 @@ Partial Public Class frmMain
             If cbPlain.Checked Then
                 sPlain = "true"
                 cbAltEmbed.Enabled = True
-                TabControl1.TabPages(1).Enabled = True
+                TabPage2.Enabled = True
             Else
                 sPlain = ""
                 cbAltEmbed.Enabled = False
-                TabControl1.TabPages(1).Enabled = False
+                TabPage2.Enabled = False
                 ' Moves the view off the page that was just disabled.
-                TabControl1.SelectedTab = TabControl1.TabPages(0)
+                TabControl1.SelectedTab = TabPage1
             End If
         Else
             cbIMG.Enabled = False
@@ -104,7 +104,7 @@ Partial Public Class frmMain
         End If
 
         'Disable/Enable Alt-Embed List Items
-        Dim Counter3 As Object
+        Dim iIndex As Integer
         Dim NewString As String = ""
         Dim ListItem As Object
         Dim buildEmbed As String
@@ -112,24 +112,24 @@ Partial Public Class frmMain
         ' ALTEMBED items are only live while both HTML and plain are on. Otherwise they are
         ' relabelled DISABLED and restored later, and unprefixed items are never touched.
         If cbHTML.Checked = False Or cbPlain.Checked = False Then
-            For Counter3 = 0 To lstEmbed.Items.Count - 1 Step 1
-                If Mid(lstEmbed.Items(Counter3), 1, Len("ALTEMBED: ")) = "ALTEMBED: " Then
+            For iIndex = 0 To lstEmbed.Items.Count - 1 Step 1
+                If Mid(lstEmbed.Items(iIndex), 1, Len("ALTEMBED: ")) = "ALTEMBED: " Then
                     ' The requested length is one more than what follows the 10-character prefix,
                     ' and Mid stops at the end of the string, so the whole rest is kept. For
                     ' example, "ALTEMBED: a.png" gives "a.png".
-                    NewString = Mid(lstEmbed.Items(Counter3), (Len("ALTEMBED: ") + 1), Len(lstEmbed.Items(Counter3)) - (Len("ALTEMBED: ") - 1))
+                    NewString = Mid(lstEmbed.Items(iIndex), (Len("ALTEMBED: ") + 1), Len(lstEmbed.Items(iIndex)) - (Len("ALTEMBED: ") - 1))
                     ' Removing and inserting at the same index keeps the order and the count, so
                     ' the loop bound stays valid.
-                    lstEmbed.Items.RemoveAt(Counter3)
-                    lstEmbed.Items.Insert(Counter3, "DISABLED: " & NewString)
+                    lstEmbed.Items.RemoveAt(iIndex)
+                    lstEmbed.Items.Insert(iIndex, "DISABLED: " & NewString)
                 End If
             Next
         Else
-            For Counter3 = 0 To lstEmbed.Items.Count - 1 Step 1
-                If Mid(lstEmbed.Items(Counter3), 1, Len("DISABLED: ")) = "DISABLED: " Then
-                    NewString = Mid(lstEmbed.Items(Counter3), (Len("DISABLED: ") + 1), Len(lstEmbed.Items(Counter3)) - (Len("DISABLED: ") - 1))
-                    lstEmbed.Items.RemoveAt(Counter3)
-                    lstEmbed.Items.Insert(Counter3, "ALTEMBED: " & NewString)
+            For iIndex = 0 To lstEmbed.Items.Count - 1 Step 1
+                If Mid(lstEmbed.Items(iIndex), 1, Len("DISABLED: ")) = "DISABLED: " Then
+                    NewString = Mid(lstEmbed.Items(iIndex), (Len("DISABLED: ") + 1), Len(lstEmbed.Items(iIndex)) - (Len("DISABLED: ") - 1))
+                    lstEmbed.Items.RemoveAt(iIndex)
+                    lstEmbed.Items.Insert(iIndex, "ALTEMBED: " & NewString)
                 End If
             Next
         End If

@@ -10,16 +10,16 @@ Partial Public Class frmMain
         End
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Surrounding quotes are stripped so a path passed quoted on the command line can be
         ' checked with File.Exists.
         Dim sLoad As String = Replace(SuperTrim(Microsoft.VisualBasic.Command()), Chr(34), "")
-        If File.Exists(AppDomain.CurrentDomain.BaseDirectory & sEZSMFile) = True Then
-            sEZSMFile = UCase(AppDomain.CurrentDomain.BaseDirectory & sEZSMFile)
+        If File.Exists(AppDomain.CurrentDomain.BaseDirectory & sEZMailSendExe) = True Then
+            sEZMailSendExe = UCase(AppDomain.CurrentDomain.BaseDirectory & sEZMailSendExe)
             ' A full path containing a space is wrapped in quotes so it stays a single argument
             ' wherever this string is used on a command line.
-            If InStr(sEZSMFile, " ") Then
-                sEZSMFile = Chr(34) & sEZSMFile & Chr(34)
+            If InStr(sEZMailSendExe, " ") Then
+                sEZMailSendExe = Chr(34) & sEZMailSendExe & Chr(34)
             End If
         End If
         Dim sName, sSerial
@@ -69,7 +69,7 @@ Partial Public Class frmMain
         ' The designer's port can be set before numPort_ValueChanged is joined, so it is read here.
         sPort = CStr(numPort.Value)
         ' The second tab starts disabled.
-        TabControl1.TabPages(1).Enabled = False
+        TabPage2.Enabled = False
         ValidateFields()
         ' A file named on the command line is loaded only if it exists and ends in .ezms or .bat,
         ' in any letter case.
@@ -95,7 +95,7 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Fills the form from the file picked in dlg, as Form1_Load does for a file on the command line.
+    ''' Fills the form from the file picked in dlg, as frmMain_Load does for a file on the command line.
     ''' </summary>
     Private Sub ImportFile(ByVal dlg As OpenFileDialog, ByVal sTitle As String, ByVal sFilter As String)
         dlg.Title = sTitle

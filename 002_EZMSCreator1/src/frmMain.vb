@@ -81,9 +81,10 @@ Partial Public Class frmMain
     ''' </summary>
     Dim bRegistered As String = CStr(False)
     ''' <summary>
-    ''' This is a bare file name with no directory part.
+    ''' The bare name of the EZMailSend program, written before the switches of an exported batch
+    ''' file; Load makes it the full path when the program lies beside this one.
     ''' </summary>
-    Dim sEZSMFile As String = "EZMAILSEND.EXE"
+    Dim sEZMailSendExe As String = "EZMAILSEND.EXE"
 
     ''' <summary>
     ''' Field initializers, including the defaults below, run before this body. Controls exist only
