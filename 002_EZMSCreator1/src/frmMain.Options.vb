@@ -66,8 +66,6 @@ Partial Public Class frmMain
         ' user never touches the list.
         cmbPriority.SelectedIndex = 1
         cmbSSL.SelectedIndex = 0
-        ' The designer's port can be set before numPort_ValueChanged is joined, so it is read here.
-        sPort = CStr(numPort.Value)
         ' The second tab starts disabled.
         TabPage2.Enabled = False
         ValidateFields()
